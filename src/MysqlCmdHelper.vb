@@ -1,0 +1,13 @@
+Public Class MysqlCmdHelper
+    Inherits DbCmdHelper
+
+    ''' <summary>
+    ''' MySQL quotes an identifier with the same character on both sides, so prefix and suffix take
+    ''' one value.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        FiledSuffix = ChrW(&H60)
+        FiledPrefix = ChrW(&H60)
+    End Sub
+End Class

@@ -1,0 +1,17 @@
+Public Class SqliteCmdHelper
+    Inherits DbCmdHelper
+
+    Public Sub New()
+        MyBase.New()
+        FiledSuffix = ChrW(&H5B)
+        FiledPrefix = ChrW(&H5D)
+    End Sub
+
+    ''' <summary>
+    ''' Single quotes are doubled so the name stays one SQL literal, and Nothing searches for an
+    ''' empty name.
+    ''' </summary>
+    Public Overrides Function SearchTableInfo(tableName As String) As String
+        Return $"select * from sqlite_master where tbl_name = '{If(tableName, String.Empty).Replace("'", "''")}';"
+    End Function
+End Class
