@@ -230,8 +230,6 @@ Public Class RCU_Logviewer
     Private m_Tree As Node = New Node()
     Private m_FolderIcon As Icon
     Private m_FileIcon As Icon
-    Private Const DI_NORMAL As Integer = 3
-    Private Declare Function DrawIconEx Lib "user32" (ByVal hDC As IntPtr, ByVal xLeft As Integer, ByVal yTop As Integer, ByVal hIcon As IntPtr, ByVal cxWidth As Integer, ByVal cyWidth As Integer, ByVal istepIfAniCur As Integer, ByVal hbrFlickerFreeDraw As Integer, ByVal diFlags As Integer) As Integer
 
     Public Sub LoadingFileTreeInit()
         ' The icons are embedded resources, so their names must match the project's default
@@ -437,9 +435,9 @@ Public Class RCU_Logviewer
             End If
         End If
         If nd.IsDirectory Then
-            DrawIconEx(e.hDC, e.Bounds.Left + nLevel * nSignWidth + 18, e.Bounds.Top + (e.Bounds.Height - 16) / 2, m_FolderIcon.Handle, 16, 16, 0, 0, DI_NORMAL)
+            e.Graphics.DrawIcon(m_FolderIcon, New Rectangle(e.Bounds.Left + nLevel * nSignWidth + 18, e.Bounds.Top + (e.Bounds.Height - 16) / 2, 16, 16))
         Else
-            DrawIconEx(e.hDC, e.Bounds.Left + nLevel * nSignWidth + 18, e.Bounds.Top + (e.Bounds.Height - 16) / 2, m_FileIcon.Handle, 16, 16, 0, 0, DI_NORMAL)
+            e.Graphics.DrawIcon(m_FileIcon, New Rectangle(e.Bounds.Left + nLevel * nSignWidth + 18, e.Bounds.Top + (e.Bounds.Height - 16) / 2, 16, 16))
         End If
         Dim c As Cell = Grid_File.Cell(e.Row, e.Col)
         Dim bMouseOver As Boolean = True
