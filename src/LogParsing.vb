@@ -30,7 +30,7 @@ Public Class LogParsing
 
 #Region "上传log到服务器"
     ''' <summary>
-    ''' MySQL connection string used by CreateTable, WriteDataToDB and AddLoadSqlRequestData. It is
+    ''' MySQL connection string used by CreateTable and WriteDataToDB. It is
     ''' a public field, so a caller can replace it before files are parsed.
     ''' </summary>
     Public DbConnString As String = "Server=logdb.example;Port=3307;Database=rculog;Uid=log_user;Pwd=<password>;charset=utf8;"
@@ -195,6 +195,9 @@ Public Class LogParsing
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function ScanFile(ByVal g_StrPath As String)
+        For Each strFileName As String In Directory.GetFiles(g_StrPath)
+            Parsefile(g_StrPath, g_StrPath + "\" + Path.GetFileName(strFileName))
+        Next
     End Function
     ''' <summary>
     ''' Handles one file. It returns False, leaving the file untouched, when the file cannot be
@@ -215,9 +218,8 @@ Public Class LogParsing
         End If
         Dim fso_file As FileInfo = New FileInfo(strFileName)
         Dim min As Integer
-        ' Minutes is only the minutes component of the span (0..59), not the total. A file last
-        ' written 1 h 0 min 30 s ago gives 0 and is skipped as recent.
-        min = (Now - fso_file.LastWriteTime).Minutes
+        ' The whole age in whole minutes, so only a file written within the last minute gives 0.
+        min = Fix((Now - fso_file.LastWriteTime).TotalMinutes)
         Dim strExtension As String = fso_file.Extension.ToUpper
         Dim lenght As Long = fso_file.Length
         If strExtension = ".DAT" And lenght <> 0 Then
@@ -293,10 +295,11 @@ Public Class LogParsing
         If InsertData = True Then
             Do
                 If g_Queue.Count > 0 Then
-                    ' startTime is reset just before the dequeue, so the printed time covers only
-                    ' the dequeue.
+                    ' startTime is reset just before the dequeue, so the printed time covers the
+                    ' dequeue and the write of that file's records.
                     startTime = Date.Now
                     logDataInfolist = g_Queue.Dequeue()
+                    WriteDataToDB(logDataInfolist)
                     Dim passTiem As TimeSpan
                     passTiem = Now - startTime
                     Console.WriteLine("线程入库时间：" & passTiem.TotalMilliseconds)
@@ -397,7 +400,7 @@ Public Class LogParsing
                 If databuff(fileindex) = &HA5 And fileindex + 3 < filelen Then   '获取包头
                     ' Bytes 2 and 3 carry the frame length. The bound check above keeps both reads
                     ' inside the buffer.
-                    Dim log_len As UInt16 = databuff(fileindex + 2) Or CByte(databuff(fileindex + 3) << 8 And &HFF)
+                    Dim log_len As UInt16 = databuff(fileindex + 2) Or (CUShort(databuff(fileindex + 3)) << 8)
                     RaiseEvent Fileschedule(fileindex, True)
                     ' A frame is taken only if it is shorter than Log_Data_Len_Max and its last
                     ' byte lies inside the file.
@@ -1209,7 +1212,7 @@ Public Class LogParsing
     ''' that is 0, which means all its bytes, check byte included, sum to 0xFF modulo 256. Example:
     ''' bytes summing to 0x2FF give 0xFF, and 255 - 255 = 0.
     ''' </summary>
-    Public Function GetSumCheckMod(dataPacket() As Byte, datalen As Byte) As Byte
+    Public Function GetSumCheckMod(dataPacket() As Byte, datalen As Integer) As Byte
         Dim sum As Integer
         Dim result As Byte
         For i As Integer = 0 To datalen - 1
@@ -1328,7 +1331,7 @@ Public Class LogParsing
         Dim builder As New DbConnectionStringBuilder
         builder.Add("Data Source", String.Format("{0}\LocalDB\LogService.db", Application.StartupPath))
         connString = builder.ToString()
-        Using db As New DbExecutor(DbExecutor.DbTypeEnum.Mysql, DbConnString)
+        Using db As New DbExecutor(DbExecutor.DbTypeEnum.Sqlite, connString)
             Dim sql As String
             Dim table As DataTable
             Dim fieldLen As Integer
@@ -1385,6 +1388,16 @@ Public Class LogParsing
     End Function
 
     Public Sub IsCreationDbFile()
+        Dim dbDir As String = String.Format("{0}\LocalDB", Application.StartupPath)
+        If File.Exists(dbDir + "\LogService.db") Then Return
+        Directory.CreateDirectory(dbDir)
+        Dim builder As New DbConnectionStringBuilder
+        builder.Add("Data Source", dbDir + "\LogService.db")
+        Using db As New DbExecutor(DbExecutor.DbTypeEnum.Sqlite, builder.ToString())
+            db.Open()
+            db.ExecuteNonQuery(CStr(CreateTablecolumn("Insqlite_UserTest")))
+            db.Close()
+        End Using
     End Sub
 
     ''' <summary>
@@ -1535,7 +1548,7 @@ Public Class LogParsing
             Try
                 db.Open()
                 table = db.ExecuteDataTable(sql, True)
-                For i As Integer = 1 To table.Rows.Count - 1
+                For i As Integer = 0 To table.Rows.Count - 1
                     If table.Rows(i)(0).ToString().Contains("sqlite_") Then
                         Continue For
                     End If
