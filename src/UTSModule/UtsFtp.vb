@@ -123,7 +123,7 @@ Public Class UtsFtp
             conn.AutoConnect()
             For Each _file As KeyValuePair(Of String, String) In FtpDownloadfile
                 Dim FilePath As String = GetPathFromFileName(_file.Value)
-                Dim File_Name_Path As String = BAK_Path & FilePath
+                Dim File_Name_Path As String = BAK_Path & Mid(_file.Value, FilePath.Length + 1)
                 Dim U_State = conn.UploadFile(_file.Value, _file.Key, FtpRemoteExists.Overwrite, True, FtpVerify.None)
                 If U_State = FtpStatus.Success Then
                     IO.File.Delete(_file.Value)
