@@ -1,7 +1,8 @@
 #!/usr/bin/env bash
 # Starts on 127.0.0.1 what the program and its tests need: MariaDB on port 3307 (database rculog,
 # the accounts of the code's connection strings, the DeleteOldRecords procedure), an FTP server on
-# port 2121 (user rcu, password rcu, root $RCU_SERVERS/ftp) and Xvfb on display :99.
+# port 2121 (user rcu, password rcu, root $RCU_SERVERS/ftp; files over 16 KB fail, so that a failed
+# upload can be seen) and Xvfb on display :99.
 # The code's host names logdb.example and nas-server.example are mapped to 127.0.0.1 in /etc/hosts.
 set -e
 D=${RCU_SERVERS:-/tmp/rculog-servers}
@@ -31,7 +32,7 @@ SQL
 $SQL < "$(dirname "$0")/../src/DeleteOldRecords.sql"
 
 if ! (exec 3<>/dev/tcp/127.0.0.1/2121) 2>/dev/null; then
-    /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$D/ftp" -u rcu -P rcu >"$D/ftp.log" 2>&1 &
+    (ulimit -f 16; exec /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$D/ftp" -u rcu -P rcu >"$D/ftp.log" 2>&1) &
     for i in $(seq 40); do (exec 3<>/dev/tcp/127.0.0.1/2121) 2>/dev/null && break; sleep 0.25; done
 fi
 
