@@ -118,6 +118,10 @@ Public Class FormTests
         Dim f As RCU_Logviewer = ShowForm(dir)
         f.Btn_refresh.PerformClick()
         Dim g = f.Grid_File
+        Dim box As Rectangle = g.Cell(2, 1).Bounds
+        CallPrivate(g, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, box.Left + box.Width \ 2, box.Top + box.Height \ 2, 0))
+        Assert.Equal({"0", "1", "0", "0"}, Col(f, 1))
+        Assert.Equal({2}, Ticked(f).Keys)
         g.Cell(1, 1).Text = "1"
         Assert.Equal({"1", "1", "1", "1"}, Col(f, 1))
         Assert.Equal(3, Ticked(f).Count)
