@@ -36,8 +36,12 @@ if ! (exec 3<>/dev/tcp/127.0.0.1/2121) 2>/dev/null; then
     for i in $(seq 40); do (exec 3<>/dev/tcp/127.0.0.1/2121) 2>/dev/null && break; sleep 0.25; done
 fi
 
-if [ ! -e /tmp/.X11-unix/X99 ]; then
+# A display left behind by an ended Xvfb keeps its socket file: only a live connection counts.
+x_up() { python3 -c "import socket; socket.socket(socket.AF_UNIX).connect('/tmp/.X11-unix/X99')" 2>/dev/null; }
+if ! x_up; then
+    rm -f /tmp/.X11-unix/X99 /tmp/.X99-lock
     Xvfb :99 -screen 0 1280x800x24 -noreset >"$D/xvfb.log" 2>&1 &
-    for i in $(seq 40); do [ -e /tmp/.X11-unix/X99 ] && break; sleep 0.25; done
+    for i in $(seq 40); do x_up && break; sleep 0.25; done
+    x_up || { cat "$D/xvfb.log"; exit 1; }
 fi
 echo "servers ready (MariaDB 127.0.0.1:3307, FTP 127.0.0.1:2121, DISPLAY=:99)"
