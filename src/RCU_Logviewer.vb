@@ -784,11 +784,12 @@ Public Class RCU_Logviewer
     End Sub
 
     ''' <summary>
-    ''' Reads SelectedNode rather than e, so GetTablename can call this with Nothing. Only level 1
-    ''' nodes, the tables under the database node, are loaded.
+    ''' Loads the clicked node, e.Node (a click is raised before the selection moves); GetTablename
+    ''' calls this with Nothing, and then SelectedNode is read. Only level 1 nodes, the tables under
+    ''' the database node, are loaded.
     ''' </summary>
     Private Sub Tree_View2_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles Tree_View2.NodeMouseClick
-        Dim CurrentNode As TreeNode = Tree_View2.SelectedNode
+        Dim CurrentNode As TreeNode = If(e Is Nothing, Tree_View2.SelectedNode, e.Node)
         Dim thisanalysis As LogParsing = New LogParsing()
         If CurrentNode Is Nothing Then
             Return

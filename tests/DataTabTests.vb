@@ -69,7 +69,7 @@ Public Class DataTabTests
 
     Private Sub ShowTable(name As String)
         Dim node As TreeNode = f.Tree_View2.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = name)
-        f.Tree_View2.SelectedNode = node
+        ' As a click raises it: e.Node is the clicked node, the selection is still on the old one.
         CallPrivate(f, "Tree_View2_NodeMouseClick", f.Tree_View2, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))
     End Sub
 

@@ -32,7 +32,7 @@ Public Class FormTests
     Public Sub J1_WindowOpensWithFolderGridAndClock()
         Dim dir As String = NewFolder()
         Dim f As RCU_Logviewer = ShowForm(dir)
-        Assert.StartsWith("RCU_Logviewer__", f.Text)
+        Assert.Equal("RCU_Logviewer__1.0.0.0", f.Text)
         Assert.Equal(dir, f.DirPath_txt.Text)
         Assert.Equal({"ID", "A", "名称", "修改日期", "类型", "大小", "备注"}, Enumerable.Range(0, 7).Select(Function(c) f.Grid_File.Cell(0, c).Text))
         Assert.True(f.systemfont.Items.Count >= 10)
