@@ -183,26 +183,30 @@ Public Class Node
 	
 	'ノードをコピーするためのルーチン
     Private Sub CopyNode(ByVal SourceNode As Node, ByVal TargetNode As Node)
-		' Rebuilds the source's subtree under the target with fresh keys, walking children by
-		' collection position. A collapsed target is collapsed before children are added, so its
-		' visible count stays 1.
+		' Rebuilds the source's subtree under the target with fresh keys, walking children along
+		' the sibling chain, so a reordered subtree keeps its order. A collapsed target is collapsed
+		' before children are added, so its visible count stays 1.
 		Dim i As Integer
 		Dim strKey, strTag As String
 		Dim objTmpNode As Node
+		Dim objSrcNode As Node
 		
+		TargetNode.IsDirectory = SourceNode.IsDirectory
 		If Not SourceNode.Expanded Then
 			TargetNode.Collapse
 		End If
 		
 		If SourceNode.ChildrenCount > 0 Then
+			objSrcNode = SourceNode.Nodes.FirstNode
 			For i = 1 To SourceNode.Nodes.Count()
-				strKey = SourceNode.Nodes.Item(i).Text
-				strTag = SourceNode.Nodes.Item(i).Tag
+				strKey = objSrcNode.Text
+				strTag = objSrcNode.Tag
 				objTmpNode = TargetNode.Nodes.Add(strKey, strTag)
-				If Not SourceNode.Nodes.Item(i).Expanded Then
+				If Not objSrcNode.Expanded Then
 					objTmpNode.Collapse
 				End If
-				CopyNode(SourceNode.Nodes.Item(i), objTmpNode)
+				CopyNode(objSrcNode, objTmpNode)
+				objSrcNode = objSrcNode.NextNode
 			Next 
 		End If
 	End Sub
@@ -378,8 +382,8 @@ Public Class Node
 	Public Sub LevelUp()
 		Dim objNewNode As Node
 		
-		' An entry never moves up to level 1 this way.
-		If mobjParent.Level = 1 Then
+		' An entry never moves up to level 1 this way, and a top-level entry has nowhere to go.
+		If mobjParent.Level <= 1 Then
 			Exit Sub
 		End If
 		

@@ -65,4 +65,19 @@ Public Class NodeLogTests
         root.Nodes.Clear()
         Assert.Equal(0, root.ChildrenCount)
     End Sub
+
+    <Fact>
+    Public Sub J24_MovedEntryKeepsChildOrderAndFolderFlag()
+        Dim root As New Node()
+        Dim a As Node = root.Nodes.Add("a")
+        root.Nodes.Add("b")
+        a.IsDirectory = True
+        a.Nodes.Add("a1")
+        a.Nodes.Add("a2").MoveUp()
+        a.MoveDown()
+        Assert.Equal({"b", "a", "a2", "a1"}, Enumerable.Range(2, 4).Select(Function(i) root.FindNode(i).Text))
+        Assert.True(root.FindNode(3).IsDirectory)
+        root.FindNode(2).LevelUp()
+        Assert.Equal({"b", "1"}, {root.FindNode(2).Text, root.FindNode(2).Level.ToString()})
+    End Sub
 End Class
