@@ -24,7 +24,7 @@ Public Class LogParsing
     Public Event Fileschedule(ispass As Integer, ismax As Boolean)
 
     Sub New()
-        g_Queue = New Queue
+        g_Queue = Queue.Synchronized(New Queue)
         IsCreationDbFile() '创建数据文件
     End Sub
 
@@ -252,10 +252,12 @@ Public Class LogParsing
                 Return False
             End If
             ' The order is: queue the records, move the file to OK, then make sure the worker is
-            ' running.
-            g_Queue.Enqueue(fileInfolist)
-            AddAvalibFileToErrorfile(path, strFileName)
-            StartThread()
+            ' running. The lock keeps the worker from ending between the queueing and the check.
+            SyncLock g_Queue
+                g_Queue.Enqueue(fileInfolist)
+                AddAvalibFileToErrorfile(path, strFileName)
+                StartThread()
+            End SyncLock
 
 
         Else
@@ -304,7 +306,11 @@ Public Class LogParsing
                     passTiem = Now - startTime
                     Console.WriteLine("线程入库时间：" & passTiem.TotalMilliseconds)
                 Else
-                    Exit Do
+                    ' A list queued meanwhile is either seen here or, once the worker is cleared,
+                    ' starts a new one.
+                    SyncLock g_Queue
+                        If g_Queue.Count = 0 Then g_FileDataToSql = Nothing : Exit Do
+                    End SyncLock
                 End If
             Loop
         Else
@@ -376,8 +382,7 @@ Public Class LogParsing
     ''' <summary>
     ''' Scans the bytes for 0xA5 headers and decodes each complete frame, linking each record to the
     ''' one before it. It returns False if any byte lies outside a valid frame, or if a length or
-    ''' trailer check fails. An exception is logged, ends the scan, and returns the flag as it
-    ''' stood.
+    ''' trailer check fails. An exception is logged, ends the scan, and returns False.
     ''' </summary>
     Private Function GetFileInfoList(datFileName As fileNameInfoStruct, datFile As Scripting.File, ByRef fileInfoList As List(Of LogDataInfoStruct), ByRef ErrMsg As String) As Boolean
 
@@ -402,9 +407,9 @@ Public Class LogParsing
                     ' inside the buffer.
                     Dim log_len As UInt16 = databuff(fileindex + 2) Or (CUShort(databuff(fileindex + 3)) << 8)
                     RaiseEvent Fileschedule(fileindex, True)
-                    ' A frame is taken only if it is shorter than Log_Data_Len_Max and its last
-                    ' byte lies inside the file.
-                    If log_len < Log_Data_Len_Max And ((fileindex + log_len - 1) < databuff.Length) Then
+                    ' A frame is taken only if its length is above 0 and below Log_Data_Len_Max
+                    ' and its last byte lies inside the file.
+                    If log_len > 0 And log_len < Log_Data_Len_Max And ((fileindex + log_len - 1) < databuff.Length) Then
                         logdatatype = databuff(fileindex + log_len - 1)
 
 
@@ -459,6 +464,7 @@ Public Class LogParsing
             RaiseEvent Fileschedule(filelen, True)
         Catch ex As Exception
             AdminLog.ApplicationLog.WriteErrorLog(ex)
+            flag = False
         End Try
         Return flag
     End Function
@@ -1026,13 +1032,13 @@ Public Class LogParsing
                     Type_Param.Add("485通讯数据:" & BitConverter.ToString(data485).Replace("-", " "))
                     DataTypes.Parsing_485Data_type(data485, Type_Param)
                 Case LCOMM.Control_Reply
-                    Type_Param.Add("RCU下发数据")
+                    Type_Param.Add("RCU接收控制回复数据")
                     Type_Param.Add(String.Format("Port_{0}", port))
                     Type_Param.Add(String.Format("Baud:{0}", baud))
                     Type_Param.Add("485通讯数据:" & BitConverter.ToString(data485).Replace("-", " "))
                     DataTypes.Parsing_485Data_type(data485, Type_Param)
                 Case LCOMM.Send_Control
-                    Type_Param.Add("RCU接收控制回复数据")
+                    Type_Param.Add("RCU下发数据")
                     Type_Param.Add(String.Format("Port_{0}", port))
                     Type_Param.Add(String.Format("Baud:{0}", baud))
                     Type_Param.Add("485通讯数据:" & BitConverter.ToString(data485).Replace("-", " "))
