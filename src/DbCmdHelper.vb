@@ -1,13 +1,13 @@
 ''' <summary>
-''' Builds the SQL text that the callers run as it is. A name is written as FiledSuffix + name +
-''' FiledPrefix, which each dialect's helper sets; values go in as escaped literals.
+''' Builds the SQL text that the callers run as it is. A name is written as FiledPrefix + name +
+''' FiledSuffix, which each dialect's helper sets; values go in as escaped literals.
 ''' </summary>
 Public Class DbCmdHelper
     Protected FiledSuffix As Char
     Protected FiledPrefix As Char
 
     Private Function QuoteName(name As String) As String
-        Return FiledSuffix & name.Replace(FiledPrefix, FiledPrefix & FiledPrefix) & FiledPrefix
+        Return FiledPrefix & name.Replace(FiledSuffix, FiledSuffix & FiledSuffix) & FiledSuffix
     End Function
 
     ''' <summary>
@@ -16,7 +16,7 @@ Public Class DbCmdHelper
     ''' </summary>
     Private Function QuoteValue(value As String) As String
         Dim text As String = If(value, String.Empty).Replace("'", "''")
-        If FiledSuffix = "`"c Then text = text.Replace("\", "\\")
+        If FiledPrefix = "`"c Then text = text.Replace("\", "\\")
         Return "'" & text & "'"
     End Function
 

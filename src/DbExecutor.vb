@@ -250,9 +250,10 @@ Public Class DbExecutor
 
     '开始事务
     Public Function BeginTransaction() As DbTransaction
-        ' The connection must already be open. Commit and Rollback act on the most recently begun
-        ' transaction.
+        ' The connection must already be open. The shared command runs in the most recently begun
+        ' transaction, and Commit and Rollback act on it.
         _transaction = _connection.BeginTransaction()
+        _command.Transaction = _transaction
         Return _transaction
     End Function
 

@@ -29,7 +29,8 @@ Public Class LogService
         _Logstore = logstore
         _Topic = topic
         _Client = New LogClient(endpoint, accessKeyId, accessKeySecret)
-        _Client.ConnectionTimeout = If(_Client.ReadWriteTimeout = 10000, True, False)
+        _Client.ReadWriteTimeout = 10000
+        _Client.ConnectionTimeout = _Client.ReadWriteTimeout
     End Sub
     Public Sub AddLogs(ByVal logItem As List(Of Aliyun.Api.LOG.Data.LogItem))
         Dim request As New PutLogsRequest

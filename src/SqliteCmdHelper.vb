@@ -3,8 +3,8 @@ Public Class SqliteCmdHelper
 
     Public Sub New()
         MyBase.New()
-        FiledSuffix = ChrW(&H5B)
-        FiledPrefix = ChrW(&H5D)
+        FiledSuffix = ChrW(&H5D)
+        FiledPrefix = ChrW(&H5B)
     End Sub
 
     ''' <summary>

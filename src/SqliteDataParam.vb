@@ -45,9 +45,10 @@ Public Class SqliteDataParam
             Case Else
                 add_str.Append($" {DataType}")
         End Select
-        If IsAutoIncrement = True Then add_str.Append(" AUTOINCREMENT")
         add_str.Append($"{IIf(IsNull = True, " Default Null", " Not Null")}")
         If IsPrimaryKey = True Then add_str.Append(" PRIMARY KEY")
+        ' SQLite takes AUTOINCREMENT only directly after PRIMARY KEY.
+        If IsAutoIncrement = True Then add_str.Append(" AUTOINCREMENT")
         Return add_str.ToString
     End Function
 

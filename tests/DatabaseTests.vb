@@ -65,7 +65,11 @@ Public Class DatabaseTests
         m = New MysqlDataParam With {.ColumnName = "n", .DataType = MysqlDataParam.DataTypeEnum.Bigint, .IsUnsigned = True, .IsAutoIncrement = True}
         Assert.Equal("`n` Bigint Default Null", m.ToAddColString())
         Dim s As New SqliteDataParam With {.ColumnName = "id", .DataType = SqliteDataParam.DataTypeEnum.Integer, .IsAutoIncrement = True, .IsNull = False, .IsPrimaryKey = True}
-        Assert.Equal("`id` Integer AUTOINCREMENT Not Null PRIMARY KEY", s.ToAddColString())
+        Assert.Equal("`id` Integer Not Null PRIMARY KEY AUTOINCREMENT", s.ToAddColString())
+        Using db As New DbExecutor(DbExecutor.DbTypeEnum.Sqlite, "Data Source=:memory:")
+            db.Open()
+            db.ExecuteNonQuery($"create table t ({s.ToAddColString()})")
+        End Using
         s = New SqliteDataParam With {.ColumnName = "name", .DataType = SqliteDataParam.DataTypeEnum.Nvarchar, .DataTypeLength = 50}
         Assert.Equal("`name` Nvarchar(50)  Default Null", s.ToAddColString())
         s = New SqliteDataParam With {.ColumnName = "b", .DataType = SqliteDataParam.DataTypeEnum.Blob, .DataTypeLength = 9}
