@@ -137,10 +137,13 @@ Public Class RCU_Logviewer
             End Try
         End Using
     End Sub
+    Dim g_CleanupDate As Date
     Public Sub Judgmentpoint()
         Dim currentTime As DateTime = DateTime.Now
-        ' Only fires when a check falls within second 0 of 03:00.
-        If currentTime.Hour = 3 AndAlso currentTime.Minute = 0 AndAlso currentTime.Second = 0 Then  ' 每天凌晨3点执行的程序
+        ' Fires on the first check within 03:00, once a day, since checks about 1.4 seconds apart
+        ' can step over any single second.
+        If currentTime.Hour = 3 AndAlso currentTime.Minute = 0 AndAlso g_CleanupDate <> currentTime.Date Then  ' 每天凌晨3点执行的程序
+            g_CleanupDate = currentTime.Date
             Console.WriteLine("现在是凌晨3点。")
             ApplicationLog.WriteErrorLog("现在是凌晨3点,开始清理过期文件与数据 （10天）")
             ' The TimeSpan is roughly 15 days, so files created more than about 15 days ago are
@@ -315,7 +318,7 @@ Public Class RCU_Logviewer
         Dim Resulstr As String = "0" + vbTab
         Dim FileSize As Double = 0
         Dim attr = File.GetAttributes(path)
-        If attr = System.IO.FileAttributes.Directory Then
+        If (attr And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
 
             Dim thisfileInfo As DirectoryInfo = New DirectoryInfo(path)
             Resulstr = Resulstr + thisfileInfo.Name + vbTab + Format(thisfileInfo.LastWriteTime, "yyyy-MM-dd HH:mm:ss") + vbTab + "Directory"
@@ -682,21 +685,24 @@ Public Class RCU_Logviewer
 
     Sub FileDataToSqlRuning()  '遍历 字典内容
         Dim thisanalysis = New LogParsing()
+        ' The batch is the files ticked when it starts, copied on the UI thread that changes the
+        ' dictionary, so a tick made during the parse waits for the next batch.
+        Dim fileNames As List(Of String) = Me.Invoke(New Func(Of List(Of String))(Function() g_RowFileDic.Values.ToList()))
         AddHandler thisanalysis.Fileschedule, AddressOf SetUIProgressBar2
-        SetUIProgressBar1("", 0, g_RowFileDic.Count)
+        SetUIProgressBar1("", 0, fileNames.Count)
         ' Files are parsed in the dictionary's enumeration order. Each full path is the watched
         ' folder plus the file name from grid column 2.
-        For i = 0 To (g_RowFileDic.Count - 1)
-            SetUIProgressBar1(g_RowFileDic.Values(i), i, 0) '设置大进度条
-            Dim fullFile As String = DirPath_txt.Text + "\" + g_RowFileDic.Values(i)
+        For i = 0 To (fileNames.Count - 1)
+            SetUIProgressBar1(fileNames(i), i, 0) '设置大进度条
+            Dim fullFile As String = DirPath_txt.Text + "\" + fileNames(i)
             Dim functiontime As DateTime = DateTime.Now()
             ' TextBox1 holds the output folder passed to the parser. The same folder is emptied of
             ' old files by Judgmentpoint.
             thisanalysis.Parsefile(TextBox1.Text, fullFile)
             Dim diff As TimeSpan = Now - functiontime
-            Console.WriteLine(String.Format("文件{0}解析时间：", g_RowFileDic.Values(i)) & diff.TotalMilliseconds)
+            Console.WriteLine(String.Format("文件{0}解析时间：", fileNames(i)) & diff.TotalMilliseconds)
         Next
-        SetUIProgressBar1("", g_RowFileDic.Count, 0)
+        SetUIProgressBar1("", fileNames.Count, 0)
     End Sub
 
 
@@ -806,9 +812,9 @@ Public Class RCU_Logviewer
                 g_TableLookup.Abort()
                 txt_find.ReadOnly = False
                 Button1.Enabled = True
-                g_OldRowColor.Clear()
             End If
         End If
+        g_OldRowColor.Clear()
 
         Dim tabledata As DataTable = thisanalysis.QueryDatabase(CurrentNode.Text)
         Grid_tab.AutoRedraw = False
@@ -877,9 +883,9 @@ Public Class RCU_Logviewer
                     g_TableLookup.Abort()
                     txt_find.ReadOnly = False
                     Button1.Enabled = True
-                    g_OldRowColor.Clear()
                 End If
             End If
+            g_OldRowColor.Clear()
             Dim tabledata As DataTable = thisanalysis.QueryDatabase("Insqlite_UserTest")
             Grid_tab.AutoRedraw = False
             Grid_tab.SetDataBinding(tabledata)
@@ -907,9 +913,9 @@ Public Class RCU_Logviewer
                         g_TableLookup.Abort()
                         txt_find.ReadOnly = False
                         Button1.Enabled = True
-                        g_OldRowColor.Clear()
                     End If
                 End If
+                g_OldRowColor.Clear()
                 Dim tabledata As DataTable = thisanalysis.QueryDatabase("Insqlite_UserTest")
                 Grid_tab.AutoRedraw = False
                 ' Binds only when the fallback table has rows.
@@ -1098,7 +1104,7 @@ Public Class RCU_Logviewer
             Grid_tab.Range(IntervalRow, 1, IntervalRow, Grid_tab.Cols - 1).BackColor = Color.Yellow
         ElseIf (e.KeyData = Keys.Down) Then                                                                 '   向下
             Dim IntervalRow As Integer = Grid_tab.ActiveCell.Row + 1
-            If IntervalRow < 1 Then
+            If IntervalRow > Grid_tab.Rows - 1 Then
                 Return
             End If
             If g_OldRowColor.Count > 0 Then
@@ -1133,11 +1139,11 @@ Public Class RCU_Logviewer
             If Not IsNothing(g_TableLookup) Then
                 If g_TableLookup.IsAlive Then
                     g_TableLookup.Abort()
-                    g_OldRowColor.Clear()
                     txt_find.ReadOnly = False
                     Button1.Enabled = True
                 End If
             End If
+            g_OldRowColor.Clear()
             ' Reloading the current table drops all search highlights and formatting.
             Dim tabledata As DataTable = thisanalysis.QueryDatabase(Label6.Text)
             Grid_tab.AutoRedraw = False
@@ -1175,7 +1181,7 @@ Public Class RCU_Logviewer
 
         For Itemrow = 1 To Grid_tab.Rows - 1
             For Itemcol = 1 To Grid_tab.Cols - 1
-                If Itemcol = 2 OrElse Itemcol = 3 AndAlso Itemcol = 6 AndAlso Itemcol = 8 OrElse Itemcol = 7 Then
+                If Itemcol = 2 OrElse Itemcol = 3 OrElse Itemcol = 6 OrElse Itemcol = 8 OrElse Itemcol = 7 Then
                     Continue For
                 End If
                 ' Whole-word mode marks exact cell matches LightSalmon. Otherwise any cell

@@ -115,6 +115,16 @@ Public Class DataTabTests
         CallPrivate(G, "OnKeyDown", New KeyEventArgs(Keys.Up))
         hovered(1)
         Assert.Equal("Launcher信息", f.Grid_RowConfig.Cell(15, 2).Text)
+        ' Down on the last row keeps it.
+        For Each r In {2, 3, 3}
+            CallPrivate(G, "OnKeyDown", New KeyEventArgs(Keys.Down))
+            hovered(r)
+        Next
+        ' Another table drops the row saved on the old one, so the same row number paints again.
+        ShowTable(macs(1))
+        ShowTable(macs(0))
+        CallPrivate(G, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, b.X + 5, b.Y + 3, 0))
+        hovered(3)
     End Sub
 
     <Fact>

@@ -50,7 +50,8 @@ Public Class FormTests
 
     <Fact>
     Public Sub J2_J3_PickWatchedAndOutputFolders()
-        Dim watched As String = NewFolder()
+        ' A folder named with a leading dot reads as Hidden as well as Directory.
+        Dim watched As String = Directory.CreateDirectory(Path.Combine(NewFolder(), ".logs")).FullName
         File.WriteAllText(Path.Combine(watched, "a.DAT"), "x")
         Dim f As RCU_Logviewer = ShowForm("")
         f.DirPath_txt.Text = ""
@@ -158,6 +159,24 @@ Public Class FormTests
         Assert.Equal({"H1", "R2", "2024-03-05 09:07:02.045", "CS IO场景控制数据", "xxxxx"},
                      {rows.Rows(0)("logprojectid"), rows.Rows(0)("logroomid"), rows.Rows(0)("log_datetime"), rows.Rows(2)("type_param_6"), rows.Rows(3)("type_param_3").ToString().Substring(0, 5)})
         Assert.Equal("302", rows.Rows(3)("log_len"))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub J8_FileTickedDuringParseWaitsForNextBatch()
+        Dim dir As String = NewFolder(), outDir As String = NewFolder()
+        Dim mac As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 7)
+        WriteOld(dir, mac & "_H1_R2_a.DAT", Frame(1, {1, 0}), 2)
+        WriteOld(dir, mac & "_H1_R2_b.DAT", Frame(1, {1, 0}), 2)
+        Dim f As RCU_Logviewer = ShowForm(dir)
+        f.TextBox1.Text = outDir
+        f.Btn_refresh.PerformClick()
+        Dim rowA As Integer = Array.IndexOf(Col(f, 2), mac & "_H1_R2_a.DAT") + 1
+        f.Grid_File.Cell(rowA, 1).Text = "1"
+        AddHandler f.Lab_4.TextChanged, Sub() f.Grid_File.Cell(5 - rowA, 1).Text = "1"
+        f.btn_analysis.PerformClick()
+        Assert.True(WaitFor(Function() Ticked(f).Count = 0 AndAlso f.Grid_File.Rows = 3))
+        Assert.Equal({mac & "_H1_R2_b.DAT"}, Directory.GetFiles(dir).Select(Function(p) Path.GetFileName(p)))
         f.Close()
     End Sub
 
