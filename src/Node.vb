@@ -14,7 +14,7 @@ Public Class Node
 	Private mstrTag As String
     Private mblnExpanded As Boolean
 	''' <summary>
-	''' Counts all descendants at every depth, not only direct children. UpdateChindrenCount keeps
+	''' Counts all descendants at every depth, not only direct children. UpdateChildrenCount keeps
 	''' it current as entries are added or removed below.
 	''' </summary>
 	Private mintChildrenCount As Integer
@@ -187,7 +187,7 @@ Public Class Node
 		' the sibling chain, so a reordered subtree keeps its order. A collapsed target is collapsed
 		' before children are added, so its visible count stays 1.
 		Dim i As Integer
-		Dim strKey, strTag As String
+		Dim strText, strTag As String
 		Dim objTmpNode As Node
 		Dim objSrcNode As Node
 		
@@ -199,9 +199,9 @@ Public Class Node
 		If SourceNode.ChildrenCount > 0 Then
 			objSrcNode = SourceNode.Nodes.FirstNode
 			For i = 1 To SourceNode.Nodes.Count()
-				strKey = objSrcNode.Text
+				strText = objSrcNode.Text
 				strTag = objSrcNode.Tag
-				objTmpNode = TargetNode.Nodes.Add(strKey, strTag)
+				objTmpNode = TargetNode.Nodes.Add(strText, strTag)
 				If Not objSrcNode.Expanded Then
 					objTmpNode.Collapse
 				End If
@@ -211,11 +211,11 @@ Public Class Node
 		End If
 	End Sub
 	
-	Friend Sub UpdateChindrenCount(ByVal diff As Integer)
+	Friend Sub UpdateChildrenCount(ByVal diff As Integer)
 		' The descendant total changes in every ancestor up to the root.
 		mintChildrenCount = mintChildrenCount + diff
 		If (Not mobjParent Is Nothing) Then
-			mobjParent.UpdateChindrenCount(diff)
+			mobjParent.UpdateChildrenCount(diff)
 		End If
 	End Sub
 	

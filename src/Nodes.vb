@@ -83,7 +83,7 @@ NOTFOUND:
 		' the PrevNode/NextNode chain holds sibling order.
 		mobjNodes.Add(objNewNode, objNewNode.Key)
 		
-		mOwner.UpdateChindrenCount(1)
+		mOwner.UpdateChildrenCount(1)
 		
 		' Added children count as visible only while the owner is expanded.
 		If mOwner.Expanded Then
@@ -111,16 +111,15 @@ NOTFOUND:
 			
 			' Only direct children are subtracted here. The nested Clear calls below subtract the
 			' deeper levels through each child.
-			mOwner.UpdateChindrenCount(-mobjNodes.Count())
+			mOwner.UpdateChildrenCount(-mobjNodes.Count())
 			If mOwner.Expanded Then
 				mOwner.UpdateVisibleNodesCount(-mobjNodes.Count())
 			End If
 			
 			mobjLastNode = Nothing
 			mobjFirstNode = Nothing
-            Dim loopTo As Integer = mobjNodes.Count()
             ' Removing from the highest index down keeps the lower indexes valid.
-            For i = loopTo To 1 Step -1
+            For i = mobjNodes.Count() To 1 Step -1
 
                 objNode = mobjNodes.Item(i)
 				If objNode.HasChildren Then
@@ -154,7 +153,7 @@ NOTFOUND:
             objPrevNode.NextNode = objNewNode
         End If
         mobjNodes.Add(objNewNode, objNewNode.Key)
-        mOwner.UpdateChindrenCount(1)
+        mOwner.UpdateChildrenCount(1)
         If mOwner.Expanded Then
             mOwner.UpdateVisibleNodesCount(1)
         End If
@@ -180,7 +179,7 @@ NOTFOUND:
 		End If
 		mobjNodes.Add(objNewNode, objNewNode.Key)
 		
-		mOwner.UpdateChindrenCount(1)
+		mOwner.UpdateChildrenCount(1)
 		
 		If mOwner.Expanded Then
 			mOwner.UpdateVisibleNodesCount(1)
@@ -219,7 +218,7 @@ NOTFOUND:
 		End If
 		Call mobjNodes.Remove(Key)
 		
-		mOwner.UpdateChindrenCount(-1)
+		mOwner.UpdateChildrenCount(-1)
 		If mOwner.Expanded Then
 			mOwner.UpdateVisibleNodesCount(-1)
 		End If
