@@ -1,13 +1,13 @@
 ''' <summary>
-''' Builds the SQL text that the callers run as it is. A name is written as FiledPrefix + name +
-''' FiledSuffix, which each dialect's helper sets; values go in as escaped literals.
+''' Builds the SQL text that the callers run as it is. A name is written as FieldPrefix + name +
+''' FieldSuffix, which each dialect's helper sets; values go in as escaped literals.
 ''' </summary>
 Public Class DbCmdHelper
-    Protected FiledSuffix As Char
-    Protected FiledPrefix As Char
+    Protected FieldSuffix As Char
+    Protected FieldPrefix As Char
 
     Private Function QuoteName(name As String) As String
-        Return FiledPrefix & name.Replace(FiledSuffix, FiledSuffix & FiledSuffix) & FiledSuffix
+        Return FieldPrefix & name.Replace(FieldSuffix, FieldSuffix & FieldSuffix) & FieldSuffix
     End Function
 
     ''' <summary>
@@ -16,7 +16,7 @@ Public Class DbCmdHelper
     ''' </summary>
     Private Function QuoteValue(value As String) As String
         Dim text As String = If(value, String.Empty).Replace("'", "''")
-        If FiledPrefix = "`"c Then text = text.Replace("\", "\\")
+        If FieldPrefix = "`"c Then text = text.Replace("\", "\\")
         Return "'" & text & "'"
     End Function
 

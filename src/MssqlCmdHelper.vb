@@ -4,7 +4,7 @@
 Public Class MssqlCmdHelper
     Inherits DbCmdHelper
     Public Sub New()
-        FiledSuffix = "]"c
-        FiledPrefix = "["c
+        FieldSuffix = "]"c
+        FieldPrefix = "["c
     End Sub
 End Class

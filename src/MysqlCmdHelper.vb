@@ -7,7 +7,7 @@ Public Class MysqlCmdHelper
     ''' </summary>
     Public Sub New()
         MyBase.New()
-        FiledSuffix = ChrW(&H60)
-        FiledPrefix = ChrW(&H60)
+        FieldSuffix = "`"c
+        FieldPrefix = "`"c
     End Sub
 End Class

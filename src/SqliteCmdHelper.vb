@@ -3,8 +3,8 @@ Public Class SqliteCmdHelper
 
     Public Sub New()
         MyBase.New()
-        FiledSuffix = ChrW(&H5D)
-        FiledPrefix = ChrW(&H5B)
+        FieldSuffix = "]"c
+        FieldPrefix = "["c
     End Sub
 
     ''' <summary>
