@@ -10,7 +10,6 @@ Partial Public Class DataTypes
     Public Shared Sub Parsing_485Data_type(ByVal data_count As Byte(), ByRef Type_Param As List(Of String)) '解析RS485_1，2，3，4的端口数据来源
         Dim scenes_control As New CS_IO_Type
         '04为RS485_1   08为RS485_2   12（0C）为RS485_3   15（0F）为RS485_4
-        '04为RS485_1   08为RS485_2   12（0C）为RS485_3   15（0F）为RS485_4
         If Parsing_C5_MUSIC(data_count) = True Then
 
             C5_MUSIC.Parsing_C5_MUSIC_DATA(data_count, Type_Param)
@@ -29,8 +28,7 @@ Partial Public Class DataTypes
     ''' </summary>
     Public Shared Function Parsing_C5_MUSIC(ByVal data_count As Byte()) As Boolean
         Try
-            Dim SUM As UInt32 = data_count.Length
-            If GetSumCheckMod(data_count, SUM) = 0 Then
+            If GetSumCheckMod(data_count, data_count.Length) = 0 Then
                 Dim len_Get As UInt32 = data_count.Count
                 ' For example, byte 4 = 0x0A and byte 5 = 0x01 accept only an 11-byte frame.
                 If len_Get = data_count(5) + data_count(4) Then
@@ -56,8 +54,7 @@ Partial Public Class DataTypes
     ''' </summary>
     Public Shared Function Parsing_CS_IO(ByVal data_count As Byte()) As Boolean
         Try
-            Dim SUM As UInt32 = data_count.Length
-            If GetSumCheckMod(data_count, SUM) = 0 Then
+            If GetSumCheckMod(data_count, data_count.Length) = 0 Then
 
                 Dim len_Get As UInt32 = data_count.Count
                 If len_Get = data_count(4) Then
@@ -82,8 +79,8 @@ Partial Public Class DataTypes
         '待定或废弃
         Dim data_content_new() As Byte = data_content.Skip(8).ToArray()
         Dim default_Check As Byte() = New Byte() {&HAA, &H55}
-        Dim recv_CRC As Byte()
-        Dim default_CRC As Byte() = {&H0, &H0}
+        Dim recv_Head As Byte()
+        Dim default_CRC As Byte()
         Dim Pack_Length As Integer
         Dim Recv_Len As Integer
         Dim ID_Unit As String
@@ -91,12 +88,12 @@ Partial Public Class DataTypes
         Dim recv_CRC_1 As Byte() = data_content_new.Skip(len_Get).Take(2).ToArray() '获取协议中的CRC校验值
         Dim byte_2 As Byte() = data_content_new.Take(len_Get).ToArray() '获取需要计算的CRC
         default_CRC = GetCRC16CheckSum(byte_2, byte_2.Length)
-        recv_CRC = data_content_new.Skip(0).Take(2).ToArray() '获取协议中的CRC校验值
+        recv_Head = data_content_new.Take(2).ToArray() '获取协议中的包头
         ' The length is stored low byte first: bytes 2 and 3 = 02 01 give 258.
         Pack_Length = data_content_new(3) * 256 + data_content_new(2)
         Recv_Len = data_content_new.Length
         ID_Unit = System.Text.ASCIIEncoding.ASCII.GetString(data_content_new.Skip(4).Take(4).ToArray())
-        If recv_CRC(0) = default_Check(0) And recv_CRC(1) = default_Check(1) Then 'First need check the defalult data
+        If recv_Head(0) = default_Check(0) And recv_Head(1) = default_Check(1) Then 'First need check the default header
 
             If Pack_Length = Recv_Len Then
                 If ID_Unit = "T3SA" Then
@@ -138,12 +135,11 @@ Partial Public Class DataTypes
         For j As Integer = 0 To length - 1 Step 1
             iChkSum = (iChkSum And &HFFFF) Xor dataBuff(j)
             For i As Integer = 0 To 7
-                iChkSum = CType(IIf((iChkSum And 1) = 0, iChkSum >> 1, (iChkSum >> 1) Xor &HA001), UInt32)
+                iChkSum = If((iChkSum And 1) = 0, iChkSum >> 1, (iChkSum >> 1) Xor &HA001UI)
             Next
         Next
         iChkSum = (iChkSum And &HFFFF)
-        ' The mask above keeps the value within UInt16, so Parse cannot overflow.
-        GetArrayToByte = BitConverter.GetBytes(UInt16.Parse(iChkSum))
+        GetArrayToByte = BitConverter.GetBytes(CUShort(iChkSum))
 
         Return GetArrayToByte
     End Function
