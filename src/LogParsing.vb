@@ -1,4 +1,3 @@
-Imports RCU_LogAgent_sqllite.LocalDBMS
 Imports System.IO
 Imports System.Threading
 Imports System.Text
@@ -208,10 +207,8 @@ Public Class LogParsing
     ''' </summary>
     Public Function Parsefile(path As String, strFileName As String) As Boolean
 
-        Dim file_list_list As New List(Of List(Of LogDataInfoStruct))
         Dim fso As New Scripting.FileSystemObject
         Dim ErrMsg As String = ""
-        Dim contentList As List(Of Scripting.File) = New List(Of Scripting.File)
 
         If IsFileReady(strFileName) = False Then
             Return False
@@ -255,7 +252,7 @@ Public Class LogParsing
             ' running. The lock keeps the worker from ending between the queueing and the check.
             SyncLock g_Queue
                 g_Queue.Enqueue(fileInfolist)
-                AddAvalibFileToErrorfile(path, strFileName)
+                AddAvailableFileToOkfile(path, strFileName)
                 StartThread()
             End SyncLock
 
@@ -323,10 +320,9 @@ Public Class LogParsing
     Private Sub AddErrorFileToErrorfile(g_StrPath As String, strFileName As String)
 
         Dim fso_Path As String = g_StrPath + "\NG\"
-        Dim DirectyFile As DirectoryInfo
 
         If Not Directory.Exists(fso_Path) Then
-            DirectyFile = Directory.CreateDirectory(fso_Path)
+            Directory.CreateDirectory(fso_Path)
         End If
         ' With no backslash, LastIndexOf returns -1 and the whole string is used as the name.
         Dim fileName As String = strFileName.Substring(strFileName.LastIndexOf("\") + 1)
@@ -337,7 +333,7 @@ Public Class LogParsing
         fso_Path = fso_Path + datattr(0) + "\"
 
         If Not Directory.Exists(fso_Path) Then
-            DirectyFile = Directory.CreateDirectory(fso_Path)
+            Directory.CreateDirectory(fso_Path)
         End If
         fso_Path = fso_Path + fileName
         Try
@@ -350,15 +346,14 @@ Public Class LogParsing
 
     End Sub
     ''' <summary>
-    ''' Same as AddAvalibFileToErrorfile's counterpart for NG, but the target is the OK folder.
+    ''' Same as AddErrorFileToErrorfile, but the target is the OK folder.
     ''' </summary>
-    Private Sub AddAvalibFileToErrorfile(g_StrPath As String, strFileName As String)
+    Private Sub AddAvailableFileToOkfile(g_StrPath As String, strFileName As String)
 
         Dim fso_Path As String = g_StrPath + "\OK\"
-        Dim DirectyFile As DirectoryInfo
         If Not Directory.Exists(fso_Path) Then
 
-            DirectyFile = Directory.CreateDirectory(fso_Path)
+            Directory.CreateDirectory(fso_Path)
         End If
         Dim fileName As String = strFileName.Substring(strFileName.LastIndexOf("\") + 1)
 
@@ -366,7 +361,7 @@ Public Class LogParsing
         fso_Path = fso_Path + datattr(0) + "\"
 
         If Not Directory.Exists(fso_Path) Then
-            DirectyFile = Directory.CreateDirectory(fso_Path)
+            Directory.CreateDirectory(fso_Path)
         End If
         fso_Path = fso_Path + fileName
         Try
@@ -394,8 +389,6 @@ Public Class LogParsing
         Dim databuff() As Byte = My.Computer.FileSystem.ReadAllBytes(datFile.Path)
         Dim filelen As UInt32 = databuff.Length
         Dim fileindex As UInt32 = 0
-        Dim logDataLen As UInt16
-        Dim logdatatype As Byte
         Dim curDataInfo As LogDataInfoStruct
         RaiseEvent Fileschedule(databuff.Length, False)
         Try
@@ -410,10 +403,6 @@ Public Class LogParsing
                     ' A frame is taken only if its length is above 0 and below Log_Data_Len_Max
                     ' and its last byte lies inside the file.
                     If log_len > 0 And log_len < Log_Data_Len_Max And ((fileindex + log_len - 1) < databuff.Length) Then
-                        logdatatype = databuff(fileindex + log_len - 1)
-
-
-
                         ' A frame must end with the trailer byte 0x5A at offset log_len - 1.
                         ' Without it, scanning moves on by one byte and the file is marked as
                         ' failed.
@@ -598,15 +587,11 @@ Public Class LogParsing
             item_Data.Log_DateTime.milliscond = hex1 Mod 1000
 
 
-            Dim [cStr] As String
             Dim log_content_len As UInt16
             log_content_len = item_Data.Log_Len - 1
             Dim log_content(log_content_len - 1) As Byte
             Array.Copy(file_data.Item(i), 12, log_content, 0, log_content_len)
             item_Data.Log_Content = log_content
-            [cStr] = BitConverter.ToString(log_content)
-            [cStr] = [cStr].Replace("-", " ")
-            [cStr] = String.Format("Data SN:{0:d} TYPE:{1:d} Len:{2:d} data_date:{3:X} hour_tick:{4:X}", item_Data.Log_SN, item_Data.Log_Type, item_Data.Log_Len, dataDate, datatemp)
             Dim Type_Param As List(Of String) = New List(Of String)
             Parsing_Data_Content(item_Data.Log_Type, log_content, Type_Param)
             Dim StrRawData As String
@@ -902,8 +887,6 @@ Public Class LogParsing
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function Parsing_Data_Content(data_type As Byte, data_content() As Byte, ByRef Type_Param As List(Of String)) As List(Of String)
-        Dim Dev_Temp_TEST As Device_Temp = New Device_Temp
-
         Try
             Select Case data_type
                 Case log_type.Launcher
@@ -1252,9 +1235,6 @@ Public Class LogParsing
     ''' only when the statement runs.
     ''' </summary>
     Public Function CreateTable(tadblname As String) As Boolean
-        Dim builder As New DbConnectionStringBuilder
-        builder.Add("Data Source", String.Format("{0}\LocalDB\LogService.db", Application.StartupPath))
-        Dim connString As String = builder.ToString()
         Using db As New DbExecutor(DbExecutor.DbTypeEnum.Mysql, DbConnString)
             Try
                 db.Open()
@@ -1275,10 +1255,6 @@ Public Class LogParsing
     ''' error it returns False, and rows from batches already committed remain.
     ''' </summary>
     Private Function WriteDataToDB(lstLogData As List(Of LogDataInfoStruct)) As Boolean
-        Dim connString As String
-        Dim builder As New DbConnectionStringBuilder
-        builder.Add("Data Source", String.Format("{0}\LocalDB\LogService.db", Application.StartupPath))
-        connString = builder.ToString()
         Dim dic As New Dictionary(Of String, String)
         Dim trans As DbTransaction
         Dim count As Integer = 0
@@ -1369,7 +1345,7 @@ Public Class LogParsing
                 If String.IsNullOrWhiteSpace(key) Then Continue For
                 ' The width is computed before the column-exists check. A value over 2048
                 ' characters therefore throws even when the column already exists.
-                fieldLen = GetFiledLength(dic(key).Length)
+                fieldLen = GetFieldLength(dic(key).Length)
                 If fieldLen = -1 Then Throw New Exception(String.Format("字段[{0}] 超过最大长度2048的限制,无法入库!", key))
                 fieldType = String.Format("varchar({0})", fieldLen)
                 If table.Columns.Contains(key) Then Continue For
@@ -1514,7 +1490,7 @@ Public Class LogParsing
     ''' Rounds a value length up to a multiple of 8 for a varchar width. 0 gives 8, 13 gives 16, and
     ''' 2048 stays 2048. Anything above 2048 gives -1.
     ''' </summary>
-    Private Shared Function GetFiledLength(len As Integer) As Integer
+    Private Shared Function GetFieldLength(len As Integer) As Integer
         If len = 0 Then
             Return 8
         ElseIf len <= 2048 Then
@@ -1575,7 +1551,6 @@ Public Class LogParsing
     ''' quotes doubled.
     ''' </summary>
     Public Function DeleteTable(tabname As String) As Boolean
-        Dim tableNames As New List(Of String)
         Dim builder As New DbConnectionStringBuilder
         builder.Add("Data Source", String.Format("{0}\LocalDB\LogService.db", Application.StartupPath))
         Dim connString As String = builder.ToString()
@@ -1599,11 +1574,9 @@ Public Class LogParsing
     ''' with embedded quotes doubled.
     ''' </summary>
     Public Function QueryDatabase(tabname As String) As DataTable
-        Dim tableNames As New List(Of String)
         Dim builder As New DbConnectionStringBuilder
         builder.Add("Data Source", String.Format("{0}\LocalDB\LogService.db", Application.StartupPath))
         Dim connString As String = builder.ToString()
-        Dim sql As String = String.Format("DROP TABLE '{0}';", tabname.Replace("'", "''"))
         Dim table As DataTable
         Using db As New DbExecutor(DbExecutor.DbTypeEnum.Sqlite, connString)
             Try
