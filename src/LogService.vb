@@ -39,7 +39,7 @@ Public Class LogService
         request.Logstore = _Logstore
         request.LogItems = logItem
         ' The response is dropped here; use the overload that takes a flag to inspect it.
-        Dim response As PutLogsResponse = _Client.PutLogs(request)
+        _Client.PutLogs(request)
     End Sub
     ''' <summary>
     ''' Sends the same request as the overload above, but returns the response to the caller.

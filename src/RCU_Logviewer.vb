@@ -20,7 +20,7 @@ Public Class RCU_Logviewer
         ' tab is shown.
         pan_sqldata.Parent = Nothing
         Timer1.Start()
-        ' Created but not started, so AotuDirToMySQL can read IsAlive before any scan has run.
+        ' Created but not started, so AutoDirToMySQL can read IsAlive before any scan has run.
         g_fileAnalysisThread = New Thread(AddressOf FileDataToSqlRuning)
         Me.Text = Me.Text + "__" + Application.ProductVersion '用程序集信息中的“版本号”信息作为该窗体的标题内容。
         My.Settings.Reload()
@@ -28,7 +28,6 @@ Public Class RCU_Logviewer
         LoadingFileTreeInit()
         g_RowFileDic = New Dictionary(Of Integer, String)
         Dim f As New System.Drawing.Text.InstalledFontCollection
-        f = New System.Drawing.Text.InstalledFontCollection
         For Each i In f.Families
             systemfont.Items.Add(i.Name)
         Next
@@ -43,7 +42,7 @@ Public Class RCU_Logviewer
         Textsize.SelectedIndex = 8
 
         Dim newFamily As String = systemfont.SelectedItem.ToString()  '设定字体
-        Dim gridFont As Font = New Font(newFamily, CSng(9.ToString()))
+        Dim gridFont As Font = New Font(newFamily, 9)
         Grid_tab.Font = gridFont
 
 
@@ -111,7 +110,7 @@ Public Class RCU_Logviewer
 
         ' With Timer1 at 200 ms this runs on every seventh tick, about every 1.4 seconds.
         If (AutoCount > 5) Then  ' 自动扫描检测
-            AotuDirToMySQL()
+            AutoDirToMySQL()
             AutoCount = 0
             Judgmentpoint()
         Else
@@ -297,8 +296,8 @@ Public Class RCU_Logviewer
         End If
         Dim files = My.Computer.FileSystem.GetFiles(filedirPath)
         For Each newFile As String In files
-            Dim [attr] = File.GetAttributes(newFile)
-            If [attr] = System.IO.FileAttributes.Directory Then
+            Dim attr = File.GetAttributes(newFile)
+            If attr = System.IO.FileAttributes.Directory Then
             Else
                 Dim thisfileInfo As FileInfo = New FileInfo(newFile)
                 If (btime - thisfileInfo.LastWriteTime).TotalSeconds > 600 Then  '时间一致无入库必要停止扫描
@@ -335,18 +334,18 @@ Public Class RCU_Logviewer
     ''' is returned instead.
     ''' </summary>
     Function GetfileSize(ByVal fileSize As Long) As String
-        Dim Assemblys As Double = 1024
+        Dim unit As Double = 1024
 
-        If fileSize < Assemblys Then
+        If fileSize < unit Then
             Return fileSize.ToString() + "B"
-        ElseIf fileSize < Math.Pow(Assemblys, 2) Then
-            Return (fileSize / Assemblys).ToString("f2") + "K" ' 继续原来大小格式
-        ElseIf fileSize < Math.Pow(Assemblys, 3) Then
-            Return (fileSize / Math.Pow(Assemblys, 2)).ToString("f2") + "M"
-        ElseIf fileSize < Math.Pow(Assemblys, 4) Then
-            Return (fileSize / Math.Pow(Assemblys, 3)).ToString("f2") + "G"
-        ElseIf fileSize < Math.Pow(Assemblys, 5) Then
-            Return (fileSize / Math.Pow(Assemblys, 4)).ToString("f2") + "T"
+        ElseIf fileSize < Math.Pow(unit, 2) Then
+            Return (fileSize / unit).ToString("f2") + "K" ' 继续原来大小格式
+        ElseIf fileSize < Math.Pow(unit, 3) Then
+            Return (fileSize / Math.Pow(unit, 2)).ToString("f2") + "M"
+        ElseIf fileSize < Math.Pow(unit, 4) Then
+            Return (fileSize / Math.Pow(unit, 3)).ToString("f2") + "G"
+        ElseIf fileSize < Math.Pow(unit, 5) Then
+            Return (fileSize / Math.Pow(unit, 4)).ToString("f2") + "T"
         Else
             Return "文件大小获取异常"
         End If
@@ -443,7 +442,6 @@ Public Class RCU_Logviewer
             e.Graphics.DrawIcon(m_FileIcon, New Rectangle(e.Bounds.Left + nLevel * nSignWidth + 18, e.Bounds.Top + (e.Bounds.Height - 16) / 2, 16, 16))
         End If
         Dim c As Cell = Grid_File.Cell(e.Row, e.Col)
-        Dim bMouseOver As Boolean = True
         e.Graphics.DrawString(c.Text, c.Font, Brushes.Black, e.Bounds.Left + nLevel * nSignWidth + 35, e.Bounds.Top + ((e.Bounds.Height - e.Graphics.MeasureString(c.Text, c.Font).Height) / 2) + 1)
         c = Nothing
         e.Handled = True
@@ -550,7 +548,7 @@ Public Class RCU_Logviewer
                             nd.Collapse()
 
                             Grid_File.AutoRedraw = False
-                            Dim n, i, j As Integer
+                            Dim n, j As Integer
 
                             n = nd.ChildrenCount
                             ' The node's children are taken to occupy the n grid rows directly
@@ -563,7 +561,7 @@ Public Class RCU_Logviewer
                         Else
                             nd.Expand()
                             Grid_File.AutoRedraw = False
-                            Dim n, i, j As Integer
+                            Dim n, j As Integer
 
                             n = nd.ChildrenCount
                             For j = 1 To n
@@ -936,7 +934,6 @@ Public Class RCU_Logviewer
             dialog.SelectedPath = My.Settings.FileDir
             If dialog.ShowDialog = DialogResult.OK Then
 
-                Dim savpath = dialog.SelectedPath
                 ' The file is named after the table shown in Label6.
                 Grid_tab.ExportToExcel(dialog.SelectedPath + $"\{Label6.Text}.xls", "数据表", True, False)
 
@@ -950,10 +947,10 @@ Public Class RCU_Logviewer
     End Sub
     Private Sub systemfont_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles systemfont.TextChanged
         Dim newFamily As String = systemfont.SelectedItem.ToString()  '设定字体
-        Dim selectionFont As Font = New Font(newFamily, CSng(9.ToString()))
+        Dim selectionFont As Font = New Font(newFamily, 9)
         Grid_tab.Selection.Font = selectionFont
     End Sub
-    Private Sub Handles_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Textsize.TextChanged
+    Private Sub Textsize_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Textsize.TextChanged
         ' Textsize text must parse as an integer.
         Grid_tab.Selection.FontSize = CInt(Textsize.Text)
     End Sub
@@ -1133,7 +1130,6 @@ Public Class RCU_Logviewer
 
     Private Sub delete_flag_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles delete_flag.Click
         Dim DBnode As TreeNode = Tree_View2.Nodes.Item(0)
-        Dim Tablen As List(Of String)
         If DBnode.Nodes.Count > 0 Then
             Dim thisanalysis As LogParsing = New LogParsing()
             If Not IsNothing(g_TableLookup) Then
@@ -1275,7 +1271,7 @@ Public Class RCU_Logviewer
         End If
         Return False
     End Function
-    Public Sub AotuDirToMySQL()
+    Public Sub AutoDirToMySQL()
         ' Runs at most once per call because of Exit Do. It needs g_fileAnalysisThread to be
         ' non-null, which is why the load handler creates that thread without starting it. A scan
         ' is skipped while a parse is still running.

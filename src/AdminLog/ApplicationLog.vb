@@ -107,10 +107,8 @@ Public NotInheritable Class ApplicationLog
                 stringBuilder.Append(msg)
 
                 ' The path is rebuilt on every write, so logging moves to a new file at midnight.
-                Dim sw As StreamWriter = _
-                    File.AppendText(String.Format("{0}{1}{2}_{3:yyyyMMdd}.Log", LogDirPath,
+                Using sw As StreamWriter = File.AppendText(String.Format("{0}{1}{2}_{3:yyyyMMdd}.Log", LogDirPath,
                                                       Path.DirectorySeparatorChar, LogFilePrefix, DateTime.Now))
-                Using (sw)
                     sw.WriteLine(stringBuilder.ToString)
 
                 End Using

@@ -114,14 +114,14 @@ Public Class UtsFtp
     ''' handled; if the upload fails, it is first copied under BAK_Path. FtpUploadReturnMsg reports
     ''' only the last file, and an exception ends the loop.
     ''' </summary>
-    Public Sub FtpUpload_UdpLogOnly(FtpDownloadfile As Dictionary(Of String, String), BAK_Path As String, ByRef FtpUploadReturnMsg As String)
+    Public Sub FtpUpload_UdpLogOnly(FtpUploadfile As Dictionary(Of String, String), BAK_Path As String, ByRef FtpUploadReturnMsg As String)
 
         Using conn As New FtpClient(_ftpHost, _ftpPort, _ftpUser, _ftpPwd)
             AddHandler conn.ValidateCertificate, New FtpSslValidation(AddressOf Me.OnValidateCertificate)
             ' Unlike the other operations, this one sets no encryption.
             conn.EncryptionMode = FtpEncryptionMode.None
             conn.AutoConnect()
-            For Each _file As KeyValuePair(Of String, String) In FtpDownloadfile
+            For Each _file As KeyValuePair(Of String, String) In FtpUploadfile
                 Dim FilePath As String = GetPathFromFileName(_file.Value)
                 Dim File_Name_Path As String = BAK_Path & Mid(_file.Value, FilePath.Length + 1)
                 Dim U_State = conn.UploadFile(_file.Value, _file.Key, FtpRemoteExists.Overwrite, True, FtpVerify.None)
