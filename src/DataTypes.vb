@@ -1,16 +1,4 @@
 Partial Public Class DataTypes
-
-    ''' <summary>
-    ''' 累加和校验：前 datalen 个字节求和取低字节，返回 255 减去它；返回 0 表示校验通过。
-    ''' </summary>
-    Public Shared Function GetSumCheckMod(dataPacket() As Byte, datalen As UInt32) As Byte
-        Dim sum As Integer
-        For i As Integer = 0 To CInt(datalen) - 1
-            sum = (sum + dataPacket(i)) And &HFF
-        Next
-        Return CByte(255 - sum)
-    End Function
-
     ''' <summary>
     ''' C5音乐数据：字节0..5为包头（字节4、5之和为帧长），其后到帧尾为数据。
     ''' </summary>

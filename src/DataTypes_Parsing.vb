@@ -28,7 +28,7 @@ Partial Public Class DataTypes
     ''' </summary>
     Public Shared Function Parsing_C5_MUSIC(ByVal data_count As Byte()) As Boolean
         Try
-            If GetSumCheckMod(data_count, data_count.Length) = 0 Then
+            If LogParsing.GetSumCheckMod(data_count, data_count.Length) = 0 Then
                 Dim len_Get As UInt32 = data_count.Count
                 ' For example, byte 4 = 0x0A and byte 5 = 0x01 accept only an 11-byte frame.
                 If len_Get = data_count(5) + data_count(4) Then
@@ -54,7 +54,7 @@ Partial Public Class DataTypes
     ''' </summary>
     Public Shared Function Parsing_CS_IO(ByVal data_count As Byte()) As Boolean
         Try
-            If GetSumCheckMod(data_count, data_count.Length) = 0 Then
+            If LogParsing.GetSumCheckMod(data_count, data_count.Length) = 0 Then
 
                 Dim len_Get As UInt32 = data_count.Count
                 If len_Get = data_count(4) Then

@@ -1201,7 +1201,7 @@ Public Class LogParsing
     ''' that is 0, which means all its bytes, check byte included, sum to 0xFF modulo 256. Example:
     ''' bytes summing to 0x2FF give 0xFF, and 255 - 255 = 0.
     ''' </summary>
-    Public Function GetSumCheckMod(dataPacket() As Byte, datalen As Integer) As Byte
+    Public Shared Function GetSumCheckMod(dataPacket() As Byte, datalen As Integer) As Byte
         Dim sum As Integer
         Dim result As Byte
         For i As Integer = 0 To datalen - 1

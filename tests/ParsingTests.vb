@@ -45,10 +45,10 @@ Public Class ParsingTests
     <Fact>
     Public Sub J18_SumCheckAndFileReady()
         Dim lp As New LogParsing()
-        Assert.Equal(249, lp.GetSumCheckMod({1, 2, 3, 100}, 3))
-        Assert.Equal(0, lp.GetSumCheckMod({&HFF, &HFF, 1}, 3))
+        Assert.Equal(249, LogParsing.GetSumCheckMod({1, 2, 3, 100}, 3))
+        Assert.Equal(0, LogParsing.GetSumCheckMod({&HFF, &HFF, 1}, 3))
         Dim longFrame As Byte() = Frame(7, New Byte(299) {})
-        Assert.Equal(0, lp.GetSumCheckMod(longFrame, longFrame.Length))
+        Assert.Equal(0, LogParsing.GetSumCheckMod(longFrame, longFrame.Length))
         Dim p As String = Path.Combine(NewFolder(), "a.DAT")
         Assert.True(lp.IsFileReady(p))
         File.WriteAllBytes(p, {1})

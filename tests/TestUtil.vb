@@ -14,14 +14,14 @@ Public Module TestUtil
         f.AddRange(content)
         f.Add(&H5A)
         Dim b As Byte() = f.ToArray()
-        b(4) = DataTypes.GetSumCheckMod(b, b.Length)
+        b(4) = LogParsing.GetSumCheckMod(b, b.Length)
         Return b
     End Function
 
     ''' <summary>A byte frame whose bytes sum to FF with the last byte as its check.</summary>
     Public Function WithSum(b As Byte()) As Byte()
         b(b.Length - 1) = 0
-        b(b.Length - 1) = DataTypes.GetSumCheckMod(b, b.Length)
+        b(b.Length - 1) = LogParsing.GetSumCheckMod(b, b.Length)
         Return b
     End Function
 
